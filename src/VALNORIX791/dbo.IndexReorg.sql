@@ -1,0 +1,3 @@
+-- Reorganisation der Indizes der VALNORIX-Datenbank
+ALTER INDEX ALL ON dbo.tabKonto REORGANIZE;
+GO
