@@ -29,6 +29,8 @@ Public Class VALNORIX
             gProvider = Provider_Bestimmen(LocalServerVersions.Text)
         End If
 
+        gUrsprungsOLEDB = "Provider=" & gProvider & ";Data Source=" & strServer & ";Initial Catalog=" & gSQLDBNAme & ";User ID=" & gSQLUser & ";Password=" & gSQLPasswort
+
         ' The form closes before ServerUpdate runs, and the rest of this handler still executes,
         ' so every global it needs must be set above.
         Me.Close()
