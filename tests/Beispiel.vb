@@ -19,6 +19,10 @@ Module Beispiel
             p.WaitForExit()
             Assert.Equal(0, p.ExitCode)
         End Using
+        ' The test host runs from elsewhere: the update folder is copied beside it.
+        For Each skript In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "VALNORIX791"))
+            File.Copy(skript, Path.Combine(UpdateOrdner, Path.GetFileName(skript)), True)
+        Next
         ' A new process of the program starts with these empty.
         gInstallPfad = ""
         gUrsprungsOLEDB = ""
