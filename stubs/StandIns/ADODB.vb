@@ -22,9 +22,9 @@ Namespace ADODB
 
         Public Sub Open(ByVal ConnectionString As String, Optional ByVal UserID As String = "", Optional ByVal Password As String = "")
             Dim teile = SqlServerStandIn.Verbindungsteile(ConnectionString)
-            Dim provider As String = ""
+            Dim provider As String = Nothing
             teile.TryGetValue("Provider", provider)
-            Select Case provider.ToUpperInvariant()
+            Select Case If(provider, "").ToUpperInvariant()
                 Case "MICROSOFT.JET.OLEDB.4.0", "MICROSOFT.ACE.OLEDB.12.0"
                     mDatenbank = SqlServerStandIn.DateiOeffnen(teile("Data Source"))
                 Case "SQLNCLI", "SQLNCLI10", "SQLNCLI11"
