@@ -20,8 +20,8 @@ Module Beispiel
             Assert.Equal(0, p.ExitCode)
         End Using
         ' The test host runs from elsewhere: the update folder is copied beside it.
-        For Each skript In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "VALNORIX791"))
-            File.Copy(skript, Path.Combine(UpdateOrdner, Path.GetFileName(skript)), True)
+        For Each datei In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "VALNORIX791"))
+            File.Copy(datei, Path.Combine(UpdateOrdner, Path.GetFileName(datei)), True)
         Next
         ' A new process of the program starts with these empty.
         gInstallPfad = ""
