@@ -8,9 +8,8 @@ Module Sqlcmd
             werte(argumente(i)) = argumente(i + 1)
         Next
         Try
-            Dim teile = SqlServerStandIn.Verbindungsteile("User ID=" & werte("-U") & ";Password=" & werte("-P") & ";Initial Catalog=" & werte("-d"))
             Dim ordner As String = SqlServerStandIn.InstanzOrdner(werte("-S"))
-            Using datenbank = SqlServerStandIn.Anmelden(ordner, teile, "", "")
+            Using datenbank = SqlServerStandIn.Anmelden(ordner, New Dictionary(Of String, String) From {{"Initial Catalog", werte("-d")}}, werte("-U"), werte("-P"))
                 Dim skript As String = File.ReadAllText(werte("-i").Replace("\", "/"))
                 For Each batch In Regex.Split(skript, "^\s*GO\s*$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
                     If batch.Trim() <> "" Then SqlServerStandIn.Ausfuehren(ordner, datenbank, batch)
