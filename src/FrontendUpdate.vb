@@ -257,7 +257,7 @@ Err_KPPUpdate:
                     pSQLServer(k) = fVS(gUrsprungsServer)
                 End If
                 Err.Clear()
-                On Error GoTo 0
+                On Error GoTo Err_AlteInfosAuslesen
                 gLogW.WriteLine("[" & Date.Now.ToString() & "] Auslesen Verbindungen - DBName: " & pDBName(k) & " Vart: " & pVArt(k) & " Verbindung: " & pVerbindung(k) & " Freigegeben: " & pFreigegeben(k) & " SQLDBName: " & pSQLDBname(k) & " SQLServer: " & pSQLServer(k))
                 k = k + 1
                 satz.MoveNext()
@@ -276,7 +276,7 @@ Err_KPPUpdate:
                     pSQLServer(k) = fVS(gUrsprungsServer)
                 End If
                 Err.Clear()
-                On Error GoTo 0
+                On Error GoTo Err_AlteInfosAuslesen
                 gLogW.WriteLine("[" & Date.Now.ToString() & "] Auslesen Verbindungen - DBName: " & pDBName(k) & " Verbindung OLEDB: " & pVerbindung(k) & " Verbindung ODBC: " & pVerbindungODBC(k) & " Freigegeben: " & pFreigegeben(k) & " SQLDBName: " & pSQLDBname(k) & " SQLServer: " & pSQLServer(k))
                 k = k + 1
                 satz.MoveNext()
@@ -289,6 +289,7 @@ Err_KPPUpdate:
 Err_AlteInfosAuslesen:
         gLogW.WriteLine("[" & Date.Now.ToString() & "] Fehler beim Auslesen der alten Systemparameter: " & Err.Number & " " & Err.Description)
         gFehler = gFehler + 1
+        If cn.State = ObjectStateEnum.adStateOpen Then cn.Close()
         Exit Function
     End Function
 
@@ -312,13 +313,13 @@ Err_AlteInfosAuslesen:
             'baut die Verbindungsinformationen in der Access-Tabelle _tabVerbindungen wieder auf
             For intVerb As Integer = 0 To (k - 1) Step 2
                 gLogW.WriteLine("[" & Date.Now.ToString() & "] Zurückschreiben Verbindungen - DBName: " & pDBName(intVerb) & " Verbindung OLEDB: " & pVerbindung(intVerb + 1) & " Verbindung ODBC: " & pVerbindung(intVerb) & " Freigegeben: " & pFreigegeben(intVerb) & " SQLDBName: " & pSQLDBname(intVerb) & " SQLServer: " & pSQLServer(intVerb))
-                cn.Execute("INSERT INTO _tabVerbindungen (DBName, VerbindungOLEDB, VerbindungODBC, SQLDBName, SQLServer) VALUES ('" & SqlText(pDBName(intVerb)) & "', '" & SqlText(pVerbindung(intVerb + 1)) & "', '" & SqlText(pVerbindung(intVerb)) & "', '" & SqlText(pSQLDBname(intVerb)) & "', '" & SqlText(pSQLServer(intVerb)) & "')")
+                cn.Execute("INSERT INTO _tabVerbindungen (DBName, VerbindungOLEDB, VerbindungODBC, Freigegeben, SQLDBName, SQLServer) VALUES ('" & SqlText(pDBName(intVerb)) & "', '" & SqlText(pVerbindung(intVerb + 1)) & "', '" & SqlText(pVerbindung(intVerb)) & "', " & pFreigegeben(intVerb) & ", '" & SqlText(pSQLDBname(intVerb)) & "', '" & SqlText(pSQLServer(intVerb)) & "')")
             Next
         Else
             'baut die Verbindungsinformationen in der Access-Tabelle _tabVerbindungen wieder auf
             For intVerb As Integer = 0 To (k - 1)
                 gLogW.WriteLine("[" & Date.Now.ToString() & "] Zurückschreiben Verbindungen - DBName: " & pDBName(intVerb) & " Verbindung OLEDB: " & pVerbindung(intVerb) & " Verbindung ODBC: " & pVerbindungODBC(intVerb) & " Freigegeben: " & pFreigegeben(intVerb) & " SQLDBName: " & pSQLDBname(intVerb) & " SQLServer: " & pSQLServer(intVerb))
-                cn.Execute("INSERT INTO _tabVerbindungen (DBName, VerbindungOLEDB, VerbindungODBC, SQLDBName, SQLServer) VALUES ('" & SqlText(pDBName(intVerb)) & "', '" & SqlText(pVerbindung(intVerb)) & "', '" & SqlText(pVerbindungODBC(intVerb)) & "', '" & SqlText(pSQLDBname(intVerb)) & "', '" & SqlText(pSQLServer(intVerb)) & "')")
+                cn.Execute("INSERT INTO _tabVerbindungen (DBName, VerbindungOLEDB, VerbindungODBC, Freigegeben, SQLDBName, SQLServer) VALUES ('" & SqlText(pDBName(intVerb)) & "', '" & SqlText(pVerbindung(intVerb)) & "', '" & SqlText(pVerbindungODBC(intVerb)) & "', " & pFreigegeben(intVerb) & ", '" & SqlText(pSQLDBname(intVerb)) & "', '" & SqlText(pSQLServer(intVerb)) & "')")
             Next
         End If
 
@@ -329,6 +330,7 @@ Err_AlteInfosAuslesen:
 Err_AlteInfosReinschreiben:
         gLogW.WriteLine("[" & Date.Now.ToString() & "] Fehler beim Zurückschreiben der alten Systemparameter: " & Err.Number & " " & Err.Description)
         gFehler = gFehler + 1
+        If cn.State = ObjectStateEnum.adStateOpen Then cn.Close()
         Exit Function
     End Function
 

@@ -16,8 +16,8 @@ Public Class FrontendUpdateTests
         End Using
         Assert.Equal({"Exportpfad|D:\Export\KPP\", "Firmenname|Muster & Söhne GmbH", "SQLServer|KPP", "Version|7.91", "VersionFuerUpdate|7.91", "VersionsDatum|12.12.2019"},
                      Abfrage(Frontend, "SELECT * FROM _tabSystemparameter ORDER BY 1"))
-        Assert.Equal({"KPP|Provider=SQLNCLI11;Data Source=localhost\VALNORIX;Initial Catalog=KPP;User ID=kppuser|ODBC;Driver={SQL Server Native Client 11.0};Server=localhost\VALNORIX;Database=KPP;Uid=kppuser|KPP|localhost\VALNORIX"},
-                     Abfrage(Frontend, "SELECT DBName, VerbindungOLEDB, VerbindungODBC, SQLDBName, SQLServer FROM _tabVerbindungen"))
+        Assert.Equal({"KPP|Provider=SQLNCLI11;Data Source=localhost\VALNORIX;Initial Catalog=KPP;User ID=kppuser|ODBC;Driver={SQL Server Native Client 11.0};Server=localhost\VALNORIX;Database=KPP;Uid=kppuser|True|KPP|localhost\VALNORIX"},
+                     Abfrage(Frontend, "SELECT DBName, VerbindungOLEDB, VerbindungODBC, Freigegeben, SQLDBName, SQLServer FROM _tabVerbindungen"))
 
         Dim schluessel = Registry.LocalMachine.OpenSubKey(gKeyPathAT)
         For Each fall In {({"DesktopLink", Environment.GetEnvironmentVariable("PUBLIC") & "/Desktop"}), ({"StartmenuLink", Environment.GetEnvironmentVariable("ALLUSERSPROFILE") & "/Start Menu"})}
@@ -53,8 +53,20 @@ Public Class FrontendUpdateTests
             Starten().VALNORIX_Installation.PerformClick()
             Assert.Contains("Die Anwendung VALNORIX 7.91 wurde aktualisiert.", dialoge.Meldungen)
         End Using
-        Assert.Equal({"KPP|Provider=SQLOLEDB;Data Source=ALT|ODBC;Server=ALT|" & fVS("KPP") & "|" & fVS("KPP")},
-                     Abfrage(Frontend, "SELECT DBName, VerbindungOLEDB, VerbindungODBC, SQLDBName, SQLServer FROM _tabVerbindungen"))
+        Assert.Equal({"KPP|Provider=SQLOLEDB;Data Source=ALT|ODBC;Server=ALT|True|" & fVS("KPP") & "|" & fVS("KPP")},
+                     Abfrage(Frontend, "SELECT DBName, VerbindungOLEDB, VerbindungODBC, Freigegeben, SQLDBName, SQLServer FROM _tabVerbindungen"))
+    End Sub
+
+    <Fact>
+    Public Sub MehrVerbindungenAlsPlatzFragenNachUndDasUpdateGehtWeiter()
+        Anlegen()
+        Ausfuehren(Frontend, "WITH RECURSIVE n(x) AS (SELECT 1 UNION ALL SELECT x + 1 FROM n WHERE x < 21) INSERT INTO _tabVerbindungen SELECT 'DB' || x, '', '', 0, '', '', '' FROM n")
+        Using dialoge As New Dialoge
+            Starten().VALNORIX_Installation.PerformClick()
+            Assert.StartsWith("Beim Auslesen der alten Systemparameter ist ein Fehler aufgetreten.", dialoge.Meldungen(0))
+            Assert.StartsWith("Das Update der Anwendung VALNORIX 7.91 ist fehlerhaft", dialoge.Meldungen(1))
+        End Using
+        Assert.Equal(21, Abfrage(Frontend, "SELECT DBName FROM _tabVerbindungen").Count)
     End Sub
 
     <Fact>

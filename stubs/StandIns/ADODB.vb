@@ -11,11 +11,17 @@ Namespace ADODB
         adUseClient = 3
     End Enum
 
+    Public Enum ObjectStateEnum
+        adStateClosed = 0
+        adStateOpen = 1
+    End Enum
+
     Public Class Connection
         Public Property CursorLocation As Integer
         Public Property Mode As ConnectModeEnum
         Public Property CommandTimeout As Integer
         Public Property ConnectionTimeout As Integer
+        Public ReadOnly Property State As ObjectStateEnum
 
         Private mDatenbank As SqliteConnection
         Private mInstanzOrdner As String
@@ -33,6 +39,7 @@ Namespace ADODB
                 Case Else
                     Throw New InvalidOperationException("Provider cannot be found. It may not be properly installed: " & provider)
             End Select
+            _State = ObjectStateEnum.adStateOpen
         End Sub
 
         Public Function Execute(ByVal CommandText As String, Optional ByRef RecordsAffected As Object = Nothing, Optional ByVal Options As Integer = -1) As Recordset
@@ -44,6 +51,7 @@ Namespace ADODB
         Public Sub Close()
             If mDatenbank IsNot Nothing Then mDatenbank.Dispose()
             mDatenbank = Nothing
+            _State = ObjectStateEnum.adStateClosed
         End Sub
     End Class
 
