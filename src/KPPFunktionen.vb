@@ -242,7 +242,7 @@ Module KPPFunktionen
             End If
             gLogW.WriteLine("[" & DateTime.Now.ToString & "] Die VALNORIX-Datenbank befindet sich auf dem Server: " & gUrsprungsServername)
             gServerText = "Die VALNORIX-Datenbank befindet sich auf dem Server: " & gUrsprungsServername
-            If UCase(gUrsprungsServername).Contains(UCase(My.Computer.Name)) Or UCase(gUrsprungsServername).Contains(UCase("LOCALHOST")) Then
+            If UCase(gUrsprungsServername).Contains(UCase(My.Computer.Name)) Or UCase(gUrsprungsServername).Contains(UCase("LOCALHOST")) Or UCase(gUrsprungsServername).Contains("(LOCAL)") Or gUrsprungsServername.Split("\"c, ","c)(0).Trim() = "." Then
 
             Else
                 gServerText = gServerText & vbCrLf & "Dieser Server befindet sich nicht auf dem lokalen Computer. Bitte verwenden Sie die Netzwerkversion des Updates."
@@ -377,7 +377,7 @@ Module KPPFunktionen
             End If
             sVersion = r(3).ToString
             If Len(sVersion) = 0 Then sVersion = "Version unbekannt"
-            If KPPVorhanden(sServer, Provider_Bestimmen(r(3).ToString)) Then
+            If KPPVorhanden(sServer, Provider_Bestimmen(sVersion)) Then
                 gLogW.WriteLine("[" & DateTime.Now.ToString & "] Server gefunden: " & sServer)
                 gLogW.WriteLine("[" & DateTime.Now.ToString & "] Version gefunden: " & sVersion)
                 gAlleServer = gAlleServer & vbCrLf & sServer
@@ -627,6 +627,7 @@ Module KPPFunktionen
 Fehler:
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] Verbindung zum Server im Frontend konnte nicht ermittelt werden. Fehler: " & Err.Number & " " & Err.Description)
         gFehler = gFehler + 1
+        If lCON.State = ADODB.ObjectStateEnum.adStateOpen Then lCON.Close()
     End Sub
 
     Public Function KPPVorhanden(ByVal pServermitPort As String, ByVal pProvider As String) As Boolean

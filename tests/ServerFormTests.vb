@@ -37,6 +37,21 @@ Public Class ServerFormTests
     End Sub
 
     <Fact>
+    Public Sub EinServerOhneVersionsangabeWirdGefunden()
+        Anlegen()
+        File.WriteAllText(Path.Combine(Ordner, "sqlserver/VALNORIX/version.txt"), "")
+        Using dialoge As New Dialoge
+            OhneServerStarten()
+            dialoge.Meldungen.Clear()
+            Dim eingabe = Formular("KPP", "kppuser", "Kpp2019")
+            eingabe.Server_suchen.PerformClick()
+            Assert.Empty(dialoge.Meldungen)
+            Assert.Equal(Environment.MachineName & "\VALNORIX", eingabe.MeineServer.Text)
+            Assert.Equal("Version unbekannt", eingabe.LocalServerVersions.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LeereFelderWerdenEinzelnAbgewiesen()
         Anlegen()
         Using dialoge As New Dialoge

@@ -29,6 +29,20 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub DerPunktUndLocalBezeichnenDenLokalenServer()
+        For Each server In {".", "(local)"}
+            Anlegen()
+            Ausfuehren(Frontend, "UPDATE _tabVerbindungen SET VerbindungOLEDB = replace(VerbindungOLEDB, 'localhost', '" & server & "')")
+            Using dialoge As New Dialoge
+                Dim fenster = Starten()
+                Assert.Contains("Die VALNORIX-Datenbank muss von Version 7.85 auf Version 7.91 aktualisiert werden.", fenster.OfficePfad.Text)
+                Assert.True(fenster.KPPDB.Enabled)
+                Assert.True(fenster.VALNORIX_Installation.Enabled)
+            End Using
+        Next
+    End Sub
+
+    <Fact>
     Public Sub OhneRegistrierungFragtDerDialogNachDemFrontendordner()
         Anlegen()
         Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(gKeyPathAT)
