@@ -65,14 +65,15 @@ Public Class Datensicherung
             KPPFunktionen.gLogW.WriteLine("[" & Date.Now.ToString & "] VALNORIX-Backend wird gesichert...")
             Me.Cursor = Cursors.WaitCursor
 
-            ' Precondition: the string holds "Initial Catalog=" followed by ";". Example:
-            ' "Provider=SQLOLEDB;Initial Catalog=ABC;" puts "I" at 19, so intPos1 is 34 (the "=").
-            ' The ";" is at 38, so Mid(…, 35, 3) gives "ABC".
+            ' Example: "Provider=SQLOLEDB;Initial Catalog=ABC;" puts "I" at 19, so intPos1 is 34
+            ' (the "="). The ";" is at 38, so Mid(…, 35, 3) gives "ABC". A value at the end of the
+            ' string runs to its end; a missing entry leaves intPos1 at 15 and gives an empty name.
             If Len(connstring) > 15 Then
                 intPos1 = InStr(connstring, "Initial Catalog=", CompareMethod.Text)
                 intPos1 = intPos1 + 15
                 intPos2 = InStr(intPos1, connstring, ";", CompareMethod.Text)
-                KPPFunktionen.gSQLDBNAme = Mid(connstring, intPos1 + 1, intPos2 - (intPos1 + 1))
+                If intPos2 = 0 Then intPos2 = Len(connstring) + 1
+                KPPFunktionen.gSQLDBNAme = If(intPos1 = 15, "", Mid(connstring, intPos1 + 1, intPos2 - (intPos1 + 1)))
                 KPPFunktionen.gLogW.WriteLine("[" & Date.Now.ToString & "] Die VALNORIX-Datenbank heißt: " & KPPFunktionen.gSQLDBNAme)
             End If
 
@@ -90,8 +91,10 @@ Public Class Datensicherung
         Me.Close()
         Exit Sub
 FehlerKPPBack:
+        Me.Cursor = Cursors.Default
         MsgBox("Die Sicherung des Backends war nicht erfolgreich. Bitte kontrollieren Sie das Installationsprotokoll")
         KPPFunktionen.gLogW.WriteLine("[" & Date.Now.ToString & "] VALNORIX-Backend-Sicherung fehlerhaft." & Err().Number & " " & Err().Description)
+        If cn.State = ADODB.ObjectStateEnum.adStateOpen Then cn.Close()
     End Sub
 
     Private Sub DataPath_Click(sender As System.Object, e As System.EventArgs) Handles DataPath.Click

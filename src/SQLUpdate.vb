@@ -64,11 +64,12 @@ Module SQLUpdate
                 ' Waits until sqlcmd exits, so the version read next reflects this script.
                 Shell(strShellBefehl, AppWinStyle.MinimizedFocus, True)
 
-                ' Converts the number back to version text: 785 gives "7.85". Stopping at the
+                ' Converts the number back to version text: 785 gives "7.85". The versions are
+                ' compared as numbers, because the backend reports 7.30 as "7.3". Stopping at the
                 ' first mismatch keeps later scripts off a schema that did not reach this step.
                 Dim BackupVersion As String = Left(i.ToString, 1) & "." & Right(i.ToString, 2)
 
-                If KPPFunktionen.Pruefe_Version = BackupVersion Then
+                If Val(KPPFunktionen.Pruefe_Version) = Val(BackupVersion) Then
                     gLogW.WriteLine("[" & Date.Now.ToString & "] Update auf Version " & BackupVersion & " erfolgreich.")
                 Else
                     gLogW.WriteLine("[" & Date.Now.ToString & "] Update auf Version " & BackupVersion & " fehlgeschlagen.")

@@ -66,30 +66,34 @@ Public Class Setup
 
             ' InStr is 1-based and "Initial Catalog=" has 16 characters, so adding 15 points at
             ' the "=". For "Initial Catalog=KPP;" at position 1: start 16, ";" at 20, and Mid(17,
-            ' 3) gives "KPP". The value must be followed by a ";".
+            ' 3) gives "KPP". A value at the end of the string runs to its end; a missing entry
+            ' leaves the start at 15 and gives an empty value.
             lngErsteZeichen = InStr(strSQLServerPath, "Initial Catalog=", CompareMethod.Text)
             lngErsteZeichen = lngErsteZeichen + 15
             lngLetzeZeichen = InStr(lngErsteZeichen, strSQLServerPath, ";", CompareMethod.Text)
-            gSQLDBNAme = Mid(strSQLServerPath, lngErsteZeichen + 1, lngLetzeZeichen - (lngErsteZeichen + 1))
+            If lngLetzeZeichen = 0 Then lngLetzeZeichen = Len(strSQLServerPath) + 1
+            gSQLDBNAme = If(lngErsteZeichen = 15, "", Mid(strSQLServerPath, lngErsteZeichen + 1, lngLetzeZeichen - (lngErsteZeichen + 1)))
             gLogW.WriteLine("[" & DateTime.Now.ToString & "] Die VALNORIX-Datenbank heißt: " & gSQLDBNAme)
 
             lngErsteZeichen = InStr(strSQLServerPath, "User ID=", CompareMethod.Text)
             ' "User ID=" has 8 characters, so adding 7 points at the "=".
             lngErsteZeichen = lngErsteZeichen + 7
             lngLetzeZeichen = InStr(lngErsteZeichen, strSQLServerPath, ";", CompareMethod.Text)
-            gSQLUser = Mid(strSQLServerPath, lngErsteZeichen + 1, lngLetzeZeichen - (lngErsteZeichen + 1))
+            If lngLetzeZeichen = 0 Then lngLetzeZeichen = Len(strSQLServerPath) + 1
+            gSQLUser = If(lngErsteZeichen = 7, "", Mid(strSQLServerPath, lngErsteZeichen + 1, lngLetzeZeichen - (lngErsteZeichen + 1)))
             gLogW.WriteLine("[" & DateTime.Now.ToString & "] Die VALNORIX-Datenbankuser heißt: " & gSQLUser)
 
             lngErsteZeichen = InStr(strSQLServerPath, "Password=", CompareMethod.Text)
             ' "Password=" has 9 characters, so adding 8 points at the "=".
             lngErsteZeichen = lngErsteZeichen + 8
             lngLetzeZeichen = InStr(lngErsteZeichen, strSQLServerPath, ";", CompareMethod.Text)
+            If lngLetzeZeichen = 0 Then lngLetzeZeichen = Len(strSQLServerPath) + 1
             ' A password that is already known takes precedence over the one in the connection
             ' string.
             If gUrsprungsPW.ToString.Length <> 0 Then ' Kennwort bereits ermittelt
                 gSQLPasswort = gUrsprungsPW
             Else
-                gSQLPasswort = Mid(strSQLServerPath, lngErsteZeichen + 1, lngLetzeZeichen - (lngErsteZeichen + 1))
+                gSQLPasswort = If(lngErsteZeichen = 8, "", Mid(strSQLServerPath, lngErsteZeichen + 1, lngLetzeZeichen - (lngErsteZeichen + 1)))
             End If
 
             Call ServerUpdate()

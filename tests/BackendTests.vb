@@ -33,6 +33,49 @@ Public Class BackendTests
     End Sub
 
     <Fact>
+    Public Sub EineVersionMitEinerNachkommastelleGiltAlsErreicht()
+        Anlegen()
+        Ausfuehren(Backend, "UPDATE _tabVersion SET DBVersion = '7.2'")
+        Dim skript As String = Path.Combine(UpdateOrdner, "dbo.Update730.sql")
+        File.WriteAllText(skript, "UPDATE dbo._tabVersion SET DBVersion = N'7.3';")
+        Try
+            Using dialoge As New Dialoge
+                Starten().KPPDB.PerformClick()
+                Assert.Equal({Aktualisiert}, dialoge.Meldungen)
+            End Using
+            Assert.Contains("Update auf Version 7.30 erfolgreich.", Log())
+        Finally
+            File.Delete(skript)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DieGespeicherteVerbindungWirdAuchOhneSchlusssemikolonOderSchluesselZerlegt()
+        ' The frontend stores an older connection encoded, its entries in any order.
+        For Each verbindung In {"Initial Catalog=KPP;User ID=kppuser;Password=Kpp2019", "User ID=kppuser;Password=Kpp2019;Initial Catalog=KPP"}
+            Anlegen()
+            Ausfuehren(Frontend, "UPDATE _tabVerbindungen SET VerbindungOLEDB = '" & fVS("Provider=SQLNCLI11;Data Source=localhost\VALNORIX;" & verbindung) & "'")
+            Using dialoge As New Dialoge
+                Dim fenster = Starten()
+                fenster.Datensichern.PerformClick()
+                Dim sicherung As Datensicherung = Global.UpdateVALNORIX_Local.My.MyProject.Forms.Datensicherung
+                sicherung.Datenpfad.Text = Ordner & "/Sicherungen"
+                sicherung.Sicherung.PerformClick()
+                fenster.KPPDB.PerformClick()
+                Assert.Equal({"Die Sicherung der Altdaten war erfolgreich.", Aktualisiert}, dialoge.Meldungen)
+            End Using
+        Next
+
+        Anlegen()
+        Ausfuehren(Frontend, "UPDATE _tabVerbindungen SET VerbindungOLEDB = 'Provider=SQLNCLI11;Data Source=localhost\VALNORIX;Initial Catalog=KPP;Integrated Security=SSPI'")
+        Using New Dialoge
+            Starten().KPPDB.PerformClick()
+        End Using
+        Assert.Equal("", gSQLUser)
+        Assert.Equal("KPP", gSQLDBNAme)
+    End Sub
+
+    <Fact>
     Public Sub SqlcmdErhaeltDasPasswortAlsEinArgumentUndDasLogVerbirgtEs()
         Anlegen()
         Const Passwort = "Kpp 2019"
