@@ -2,7 +2,7 @@ Imports ADODB
 Module DoppelteKonten
     ''' <summary>
     ''' Reports whether index IX_Konto exists on dbo.tabKonto as "Ja" or "Nein". A failed connection
-    ''' gives "Nein".
+    ''' or index query gives "Nein".
     ''' </summary>
     Function KontoIndexVorhanden() As String
         ' Execution continues after any failure. Errors are caught only by testing Err.Number
@@ -27,8 +27,8 @@ Module DoppelteKonten
             Dim s1 As String
             s1 = "Der im VALNORIX-Frontend angegebene Server oder die Datenbank existiert nicht oder ist nicht erreichbar. Bitte stellen Sie sicher, dass die Angaben im aktuell installierten Frontend korrekt sind und versuchen Sie es erneut."
             MsgBox(s1)
-            Err.Clear()
             gLogW.WriteLine($"[{Date.Now}] Verbindung zum Server fehlgeschlagen. Fehler: {Err.Number} {Err.Description}")
+            Err.Clear()
             KontoIndexVorhanden = "Nein"
         Else
 
@@ -42,6 +42,7 @@ Module DoppelteKonten
             If Err.Number <> 0 Then
                 gLogW.WriteLine($"[{Date.Now}] Vorhandensein von Index IX_Konto auf tabKonto konnte nicht überprüft werden. Fehler: {Err.Number} {Err.Description}")
                 Err.Clear()
+                KontoIndexVorhanden = "Nein"
             Else
 
                 If oRs.EOF = False Then
@@ -88,8 +89,8 @@ Module DoppelteKonten
             Dim s1 As String
             s1 = "Der im VALNORIX-Frontend angegebene Server oder die Datenbank existiert nicht oder ist nicht erreichbar. Bitte stellen Sie sicher, dass die Angaben im aktuell installierten Frontend korrekt sind und versuchen Sie es erneut."
             MsgBox(s1)
-            Err.Clear()
             gLogW.WriteLine($"[{Date.Now}] Verbindung zum Server fehlgeschlagen. Fehler: {Err.Number} {Err.Description}")
+            Err.Clear()
             Datenbereinigen = "NOK"
         Else
 
