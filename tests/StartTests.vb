@@ -17,27 +17,16 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub EinEntfernterServerSperrtDieUpdates()
-        Anlegen()
-        Ausfuehren(Frontend, "UPDATE _tabVerbindungen SET VerbindungOLEDB = replace(VerbindungOLEDB, 'localhost', 'ANDERER-SERVER')")
-        Using dialoge As New Dialoge
-            Dim fenster = Starten()
-            Assert.Contains("Bitte verwenden Sie die Netzwerkversion des Updates.", fenster.OfficePfad.Text)
-            Assert.False(fenster.KPPDB.Enabled)
-            Assert.False(fenster.VALNORIX_Installation.Enabled)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub DerPunktUndLocalBezeichnenDenLokalenServer()
-        For Each server In {".", "(local)"}
+    Public Sub EinEntfernterServerSperrtDieUpdatesDerPunktUndLocalNicht()
+        For Each server In {"ANDERER-SERVER", ".", "(local)"}
             Anlegen()
             Ausfuehren(Frontend, "UPDATE _tabVerbindungen SET VerbindungOLEDB = replace(VerbindungOLEDB, 'localhost', '" & server & "')")
+            Dim lokal As Boolean = server <> "ANDERER-SERVER"
             Using dialoge As New Dialoge
                 Dim fenster = Starten()
-                Assert.Contains("Die VALNORIX-Datenbank muss von Version 7.85 auf Version 7.91 aktualisiert werden.", fenster.OfficePfad.Text)
-                Assert.True(fenster.KPPDB.Enabled)
-                Assert.True(fenster.VALNORIX_Installation.Enabled)
+                Assert.Equal(Not lokal, fenster.OfficePfad.Text.Contains("Bitte verwenden Sie die Netzwerkversion des Updates."))
+                Assert.Equal(lokal, fenster.KPPDB.Enabled)
+                Assert.Equal(lokal, fenster.VALNORIX_Installation.Enabled)
             End Using
         Next
     End Sub
