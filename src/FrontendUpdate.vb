@@ -112,7 +112,7 @@ Err_KPPUpdate:
 
         ' If the key or value is missing, the path stays empty and no shortcut is deleted or
         ' created.
-        rk = Registry.LocalMachine.OpenSubKey("SOFTWARE\LORDAVEX\KPPATSQL")
+        rk = Registry.LocalMachine.OpenSubKey(gKeyPathAT)
 
         If Not rk Is Nothing Then
             strDesktop = rk.GetValue("DesktopLink")
@@ -152,7 +152,7 @@ Err_KPPUpdate:
 
         Dim intFehler As Integer = 0
 
-        rk = Registry.LocalMachine.OpenSubKey("SOFTWARE\LORDAVEX\KPPATSQL")
+        rk = Registry.LocalMachine.OpenSubKey(gKeyPathAT)
 
         If Not rk Is Nothing Then
             strStartmenue = rk.GetValue("StartmenuLink")

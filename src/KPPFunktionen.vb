@@ -258,7 +258,7 @@ Module KPPFunktionen
             Exit Sub
         End If
 
-        lCON.CursorLocation = 3
+        lCON.CursorLocation = ADODB.CursorLocationEnum.adUseClient
         lCON.Mode = ADODB.ConnectModeEnum.adModeRead
         lCON.CommandTimeout = 15
         lCON.ConnectionTimeout = 15
@@ -301,7 +301,7 @@ Module KPPFunktionen
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] Verbindung zum Server herstellen...")
         DB = gUrsprungsOLEDB
 
-        lCON.CursorLocation = 3
+        lCON.CursorLocation = ADODB.CursorLocationEnum.adUseClient
         lCON.Mode = ADODB.ConnectModeEnum.adModeRead
         lCON.CommandTimeout = 15
         lCON.ConnectionTimeout = 15
@@ -643,7 +643,7 @@ Fehler:
 
         lConnString = "Provider=" & pProvider & ";Password=" & gSQLPasswort & ";User ID=" & gSQLUser & ";Data Source=" & pServermitPort
 
-        lCON.CursorLocation = 3
+        lCON.CursorLocation = ADODB.CursorLocationEnum.adUseClient
         lCON.Mode = ADODB.ConnectModeEnum.adModeRead
         lCON.ConnectionTimeout = 15
         lCON.CommandTimeout = 15
@@ -698,7 +698,7 @@ Public Function VerknuepfungenAnlegen(pWas As String) As Integer
         lLink.TargetPath = gAccessPfad
         lLink.arguments = """" & quelle & """"
 
-        lLink.WindowStyle = 3
+        lLink.WindowStyle = AppWinStyle.MaximizedFocus
         lLink.IconLocation = gInstallPfad & "VALNORIX.ico"
         lLink.Description = gLinkName
 

@@ -21,7 +21,7 @@ Module SQLUpdate
         ' The script name is appended directly to this path, so gInstallationsOrdner must end with
         ' a path separator.
         strUpdatePfad = New System.IO.FileInfo(System.Windows.Forms.Application.ExecutablePath).DirectoryName & gInstallationsOrdner
-        strUpdateScript = Chr(34) & strUpdatePfad & gSQLScript & Chr(34)
+        strUpdateScript = ControlChars.Quote & strUpdatePfad & gSQLScript & ControlChars.Quote
         strSQLCMD = "sqlcmd.exe -i "
 
         strBackendVersion = KPPFunktionen.Pruefe_Version()
@@ -47,16 +47,16 @@ Module SQLUpdate
         intBackendversion = Left(strBackendVersion, 1) & Right(strBackendVersion, 2)
 
         ' Numbers without a script file are skipped, so gaps in the numbering are allowed.
-        For i = intBackendversion + 1 To 791
+        For i = intBackendversion + 1 To gAktuelleVersionInt
 
             ' Rebuilt on each pass because the previous pass already replaced XXX in this
             ' variable.
-            strUpdateScript = Chr(34) & strUpdatePfad & gSQLScript & Chr(34)
+            strUpdateScript = ControlChars.Quote & strUpdatePfad & gSQLScript & ControlChars.Quote
 
             strUpdateScript = Replace(strUpdateScript, "XXX", i.ToString)
 
             ' Dir needs the bare path, without the quotes added for the command line.
-            strUpdateScriptP = Replace(strUpdateScript, Chr(34), "")
+            strUpdateScriptP = Replace(strUpdateScript, ControlChars.Quote, "")
             If Dir(strUpdateScriptP) <> "" Then
 
                 strShellBefehl = strSQLCMD & strUpdateScript & " -S " & Argument(gUrsprungsServername) & " -U " & Argument(gSQLUser) & " -P " & Argument(gSQLPasswort) & " -d " & Argument(gSQLDBNAme)
@@ -78,7 +78,7 @@ Module SQLUpdate
             End If
         Next i
 
-        If KPPFunktionen.Pruefe_Version = "7.91" Then
+        If KPPFunktionen.Pruefe_Version = gVersion Then
             MsgBox("Die VALNORIX-Datenbank wurde auf Version 7.91 aktualisiert.")
             ' The button stays enabled only when 7.91 was not reached.
             Setup.KPPDB.Enabled = False
@@ -91,8 +91,8 @@ Module SQLUpdate
 
     Public Sub IndexReorganisation()
         ' strUpdatePfad and strSQLCMD are set only in ServerUpdate, so that must run first.
-        strUpdateScript = Chr(34) & strUpdatePfad & "dbo.IndexReorg.sql" & Chr(34)
-        strUpdateScriptP = Replace(strUpdateScript, Chr(34), "")
+        strUpdateScript = ControlChars.Quote & strUpdatePfad & "dbo.IndexReorg.sql" & ControlChars.Quote
+        strUpdateScriptP = Replace(strUpdateScript, ControlChars.Quote, "")
         If Dir(strUpdateScriptP) <> "" Then
             strShellBefehl = strSQLCMD & strUpdateScript & " -S " & Argument(gUrsprungsServername) & " -U " & Argument(gSQLUser) & " -P " & Argument(gSQLPasswort) & " -d " & Argument(gSQLDBNAme)
             gLogW.WriteLine("[" & Date.Now.ToString & "] SQL-Reorg-Befehl: " & OhnePasswort(strShellBefehl))
@@ -109,12 +109,12 @@ Module SQLUpdate
         ' and the quote is escaped, so a\"b becomes "a\\\"b". Nothing gives an empty quoted
         ' argument.
         If wert Is Nothing Then wert = ""
-        Dim ergebnis As String = Chr(34)
+        Dim ergebnis As String = ControlChars.Quote
         Dim anzahlBackslash As Integer = 0
         For Each zeichen As Char In wert
             If zeichen = "\"c Then
                 anzahlBackslash += 1
-            ElseIf zeichen = Chr(34) Then
+            ElseIf zeichen = ControlChars.Quote Then
                 ergebnis &= New String("\"c, anzahlBackslash + 1)
                 anzahlBackslash = 0
             Else
@@ -124,7 +124,7 @@ Module SQLUpdate
         Next
         ' Trailing backslashes are doubled so the closing quote is not escaped: C:\x\ becomes
         ' "C:\x\\".
-        Return ergebnis & New String("\"c, anzahlBackslash) & Chr(34)
+        Return ergebnis & New String("\"c, anzahlBackslash) & ControlChars.Quote
     End Function
 
     ' Entfernt das Passwort aus einem Befehl für die Protokollierung
