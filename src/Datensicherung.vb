@@ -5,8 +5,7 @@ Public Class Datensicherung
 
     Private Sub Sicherung_Click(sender As System.Object, e As System.EventArgs) Handles Sicherung.Click
 
-        Dim cn As ADODB.Connection = Nothing
-        cn = New ADODB.Connection
+        Dim cn As New ADODB.Connection
 
         If Datenpfad.Text = "" Then
             MsgBox("Bitte geben Sie den Pfad, an dem die Sicherungsdateien erstellt werden sollen.")
@@ -93,7 +92,7 @@ Public Class Datensicherung
 FehlerKPPBack:
         Me.Cursor = Cursors.Default
         MsgBox("Die Sicherung des Backends war nicht erfolgreich. Bitte kontrollieren Sie das Installationsprotokoll")
-        KPPFunktionen.gLogW.WriteLine("[" & Date.Now.ToString & "] VALNORIX-Backend-Sicherung fehlerhaft." & Err().Number & " " & Err().Description)
+        KPPFunktionen.gLogW.WriteLine("[" & Date.Now.ToString & "] VALNORIX-Backend-Sicherung fehlerhaft." & Err.Number & " " & Err.Description)
         If cn.State = ADODB.ObjectStateEnum.adStateOpen Then cn.Close()
     End Sub
 

@@ -13,20 +13,17 @@ Module DoppelteKonten
         'Connectionstring abfragen und öffnen (entpr. Variable oder registry-Eintrag)
         gLogW.WriteLine($"[{Date.Now}] Index IX_Konto auf tabKonto wird gesucht...")
         gLogW.WriteLine($"[{Date.Now}] Verbindung zum Server herstellen...")
-        Dim strOLED As String = gUrsprungsOLEDB
         With oConnection
             .CursorLocation = CursorLocationEnum.adUseClient
             .Mode = ConnectModeEnum.adModeRead
             .CommandTimeout = 15
             .ConnectionTimeout = 15
-            .Open(strOLED, "", "")
+            .Open(gUrsprungsOLEDB, "", "")
         End With
 
         If Err.Number <> 0 Then
 
-            Dim s1 As String
-            s1 = "Der im VALNORIX-Frontend angegebene Server oder die Datenbank existiert nicht oder ist nicht erreichbar. Bitte stellen Sie sicher, dass die Angaben im aktuell installierten Frontend korrekt sind und versuchen Sie es erneut."
-            MsgBox(s1)
+            MsgBox("Der im VALNORIX-Frontend angegebene Server oder die Datenbank existiert nicht oder ist nicht erreichbar. Bitte stellen Sie sicher, dass die Angaben im aktuell installierten Frontend korrekt sind und versuchen Sie es erneut.")
             gLogW.WriteLine($"[{Date.Now}] Verbindung zum Server fehlgeschlagen. Fehler: {Err.Number} {Err.Description}")
             Err.Clear()
             KontoIndexVorhanden = "Nein"
@@ -72,7 +69,6 @@ Module DoppelteKonten
 
         'Connectionstring abfragen und öffnen (entpr. Variable oder registry-Eintrag)
         gLogW.WriteLine($"[{Date.Now}] Verbindung zum Server herstellen...")
-        Dim strOLED As String = gUrsprungsOLEDB
 
         With oConnection
             .CursorLocation = CursorLocationEnum.adUseClient
@@ -81,14 +77,12 @@ Module DoppelteKonten
             ' procedure room to run on large data.
             .CommandTimeout = 6000
             .ConnectionTimeout = 6000
-            .Open(strOLED, "", "")
+            .Open(gUrsprungsOLEDB, "", "")
         End With
 
         If Err.Number <> 0 Then
 
-            Dim s1 As String
-            s1 = "Der im VALNORIX-Frontend angegebene Server oder die Datenbank existiert nicht oder ist nicht erreichbar. Bitte stellen Sie sicher, dass die Angaben im aktuell installierten Frontend korrekt sind und versuchen Sie es erneut."
-            MsgBox(s1)
+            MsgBox("Der im VALNORIX-Frontend angegebene Server oder die Datenbank existiert nicht oder ist nicht erreichbar. Bitte stellen Sie sicher, dass die Angaben im aktuell installierten Frontend korrekt sind und versuchen Sie es erneut.")
             gLogW.WriteLine($"[{Date.Now}] Verbindung zum Server fehlgeschlagen. Fehler: {Err.Number} {Err.Description}")
             Err.Clear()
             Datenbereinigen = "NOK"

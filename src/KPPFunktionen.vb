@@ -203,8 +203,6 @@ Module KPPFunktionen
         Setup.Show()
         Application.DoEvents()
         Setup.Enabled = False
-        Dim sPfad As String
-        sPfad = New FileInfo(Application.ExecutablePath).DirectoryName & "\"
 
         Server_Auslesen()
 
@@ -242,7 +240,7 @@ Module KPPFunktionen
             End If
             gLogW.WriteLine("[" & DateTime.Now.ToString & "] Die VALNORIX-Datenbank befindet sich auf dem Server: " & gUrsprungsServername)
             gServerText = "Die VALNORIX-Datenbank befindet sich auf dem Server: " & gUrsprungsServername
-            If UCase(gUrsprungsServername).Contains(UCase(My.Computer.Name)) Or UCase(gUrsprungsServername).Contains(UCase("LOCALHOST")) Or UCase(gUrsprungsServername).Contains("(LOCAL)") Or gUrsprungsServername.Split("\"c, ","c)(0).Trim() = "." Then
+            If UCase(gUrsprungsServername).Contains(UCase(My.Computer.Name)) Or UCase(gUrsprungsServername).Contains("LOCALHOST") Or UCase(gUrsprungsServername).Contains("(LOCAL)") Or gUrsprungsServername.Split("\"c, ","c)(0).Trim() = "." Then
 
             Else
                 gServerText = gServerText & vbCrLf & "Dieser Server befindet sich nicht auf dem lokalen Computer. Bitte verwenden Sie die Netzwerkversion des Updates."
@@ -294,18 +292,16 @@ Module KPPFunktionen
 
         Dim lCON As New ADODB.Connection
         Dim lVersRS As ADODB.Recordset
-        Dim DB As String
 
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] Aktuelle Version der VALNORIX-Datenbank auf SQL Server " & gUrsprungsServer & " wird überprüft...")
 
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] Verbindung zum Server herstellen...")
-        DB = gUrsprungsOLEDB
 
         lCON.CursorLocation = ADODB.CursorLocationEnum.adUseClient
         lCON.Mode = ADODB.ConnectModeEnum.adModeRead
         lCON.CommandTimeout = 15
         lCON.ConnectionTimeout = 15
-        lCON.Open(DB)
+        lCON.Open(gUrsprungsOLEDB)
         If Err.Number <> 0 Then
             MsgBox("Der im VALNORIX-Frontend angegebene Server oder die Datenbank existiert nicht oder ist nicht erreichbar. Bitte stellen Sie sicher, dass die Angaben im aktuell installierten Frontend korrekt sind und versuchen Sie es erneut.")
             gLogW.WriteLine("[" & DateTime.Now.ToString & "] Verbindung zum Server fehlgeschlagen. Fehler: " & Err.Number & " " & Err.Description)

@@ -11,9 +11,7 @@ Public Class KPPNichtRegistriert
     ''' added.
     ''' </summary>
     Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
-        Dim bolErg As Boolean
-        bolErg = System.IO.Directory.Exists(KPPFrontendPfad.Text)
-        If bolErg = True Then
+        If System.IO.Directory.Exists(KPPFrontendPfad.Text) Then
             KPPFunktionen.gInstallPfad = KPPFrontendPfad.Text
         Else
             MsgBox("Der angegebene Ordner existiert nicht, bitte ändern Sie Ihre Eingabe oder brechen Sie den gesamten Vorgang ab.")

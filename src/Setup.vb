@@ -90,7 +90,7 @@ Public Class Setup
             If lngLetzeZeichen = 0 Then lngLetzeZeichen = Len(strSQLServerPath) + 1
             ' A password that is already known takes precedence over the one in the connection
             ' string.
-            If gUrsprungsPW.ToString.Length <> 0 Then ' Kennwort bereits ermittelt
+            If gUrsprungsPW.Length <> 0 Then ' Kennwort bereits ermittelt
                 gSQLPasswort = gUrsprungsPW
             Else
                 gSQLPasswort = If(lngErsteZeichen = 8, "", Mid(strSQLServerPath, lngErsteZeichen + 1, lngLetzeZeichen - (lngErsteZeichen + 1)))
