@@ -668,7 +668,7 @@ Public Function VerknuepfungenAnlegen(pWas As String) As Integer
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] Frontendsuche...")
 
         Dim lShell, lRegObj, lLink As Object
-        Dim lStartMenu, quelle As String
+        Dim lOrdner, quelle As String
 
         quelle = gInstallPfad & "VALNORIX.accde"
 
@@ -679,18 +679,18 @@ Public Function VerknuepfungenAnlegen(pWas As String) As Integer
 
         Select Case pWas
             Case "Desktop"
-                lStartMenu = lShell.SpecialFolders("AllUsersDesktop").ToString
+                lOrdner = lShell.SpecialFolders("AllUsersDesktop").ToString
             Case "UserDesktop"
-                lStartMenu = lShell.SpecialFolders("Desktop").ToString
+                lOrdner = lShell.SpecialFolders("Desktop").ToString
             Case "Startmenu"
-                lStartMenu = lShell.SpecialFolders("AllUsersStartmenu").ToString
+                lOrdner = lShell.SpecialFolders("AllUsersStartmenu").ToString
             Case "UserStartmenu"
-                lStartMenu = lShell.SpecialFolders("Startmenu").ToString
+                lOrdner = lShell.SpecialFolders("Startmenu").ToString
             Case Else
-                lStartMenu = ""
+                lOrdner = ""
         End Select
 
-        lLink = lShell.CreateShortcut(lStartMenu & "\" & gLinkName & ".lnk")
+        lLink = lShell.CreateShortcut(lOrdner & "\" & gLinkName & ".lnk")
         lLink.TargetPath = gAccessPfad
         lLink.arguments = """" & quelle & """"
 
@@ -701,7 +701,7 @@ Public Function VerknuepfungenAnlegen(pWas As String) As Integer
         lLink.Save
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] " & pWas & "-Verknüpfung wurde angelegt.")
 
-        lRegObj.SetStringValue(HKEY_LOCAL_MACHINE, gKeyPathAT, pWas & "Link", lStartMenu & "\" & gLinkName & ".lnk")
+        lRegObj.SetStringValue(HKEY_LOCAL_MACHINE, gKeyPathAT, pWas & "Link", lOrdner & "\" & gLinkName & ".lnk")
         gLogW.WriteLine("[" & DateTime.Now.ToString & "] Eintrag in Registry für " & pWas & "Link: " & reg.GetValue(pWas & "Link"))
 
         'Desktop-Icon aktualisieren

@@ -1,6 +1,6 @@
 Public Class KPPNichtRegistriert
 
-    Private Sub Server_suchen_Click(sender As System.Object, e As System.EventArgs) Handles KPP_Suchen.Click
+    Private Sub KPP_Suchen_Click(sender As System.Object, e As System.EventArgs) Handles KPP_Suchen.Click
         If FolderBrowserDialog1.ShowDialog() = DialogResult.OK Then
             KPPFrontendPfad.Text = FolderBrowserDialog1.SelectedPath
         End If

@@ -67,12 +67,12 @@ Module SQLUpdate
                 ' Converts the number back to version text: 785 gives "7.85". The versions are
                 ' compared as numbers, because the backend reports 7.30 as "7.3". Stopping at the
                 ' first mismatch keeps later scripts off a schema that did not reach this step.
-                Dim BackupVersion As String = Left(i.ToString, 1) & "." & Right(i.ToString, 2)
+                Dim SkriptVersion As String = Left(i.ToString, 1) & "." & Right(i.ToString, 2)
 
-                If Val(KPPFunktionen.Pruefe_Version) = Val(BackupVersion) Then
-                    gLogW.WriteLine("[" & Date.Now.ToString & "] Update auf Version " & BackupVersion & " erfolgreich.")
+                If Val(KPPFunktionen.Pruefe_Version) = Val(SkriptVersion) Then
+                    gLogW.WriteLine("[" & Date.Now.ToString & "] Update auf Version " & SkriptVersion & " erfolgreich.")
                 Else
-                    gLogW.WriteLine("[" & Date.Now.ToString & "] Update auf Version " & BackupVersion & " fehlgeschlagen.")
+                    gLogW.WriteLine("[" & Date.Now.ToString & "] Update auf Version " & SkriptVersion & " fehlgeschlagen.")
                     Exit For
                 End If
             End If

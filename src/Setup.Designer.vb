@@ -27,7 +27,7 @@ Partial Class Setup
         Me.Willkommen = New System.Windows.Forms.Label()
         Me.Starttext = New System.Windows.Forms.Label()
         Me.VALNORIX_Installation = New System.Windows.Forms.Button()
-        Me.OfficePfad = New System.Windows.Forms.TextBox()
+        Me.Hinweise = New System.Windows.Forms.TextBox()
         Me.Abbrechen = New System.Windows.Forms.Button()
         Me.KPPDB = New System.Windows.Forms.Button()
         Me.Label5 = New System.Windows.Forms.Label()
@@ -83,23 +83,23 @@ Partial Class Setup
         Me.VALNORIX_Installation.Text = "Update &KPP Auswahltool auf Version "
         Me.VALNORIX_Installation.UseVisualStyleBackColor = True
         '
-        'OfficePfad
+        'Hinweise
         '
-        Me.OfficePfad.AcceptsReturn = True
-        Me.OfficePfad.AcceptsTab = True
-        Me.OfficePfad.BackColor = System.Drawing.SystemColors.HighlightText
-        Me.OfficePfad.Font = New System.Drawing.Font("Microsoft Sans Serif", 10.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.OfficePfad.ForeColor = System.Drawing.Color.Black
-        Me.OfficePfad.Location = New System.Drawing.Point(17, 154)
-        Me.OfficePfad.MaximumSize = New System.Drawing.Size(1800, 300)
-        Me.OfficePfad.MinimumSize = New System.Drawing.Size(776, 60)
-        Me.OfficePfad.Multiline = True
-        Me.OfficePfad.Name = "OfficePfad"
-        Me.OfficePfad.ReadOnly = True
-        Me.OfficePfad.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-        Me.OfficePfad.Size = New System.Drawing.Size(885, 150)
-        Me.OfficePfad.TabIndex = 10
-        Me.OfficePfad.TabStop = False
+        Me.Hinweise.AcceptsReturn = True
+        Me.Hinweise.AcceptsTab = True
+        Me.Hinweise.BackColor = System.Drawing.SystemColors.HighlightText
+        Me.Hinweise.Font = New System.Drawing.Font("Microsoft Sans Serif", 10.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Hinweise.ForeColor = System.Drawing.Color.Black
+        Me.Hinweise.Location = New System.Drawing.Point(17, 154)
+        Me.Hinweise.MaximumSize = New System.Drawing.Size(1800, 300)
+        Me.Hinweise.MinimumSize = New System.Drawing.Size(776, 60)
+        Me.Hinweise.Multiline = True
+        Me.Hinweise.Name = "Hinweise"
+        Me.Hinweise.ReadOnly = True
+        Me.Hinweise.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+        Me.Hinweise.Size = New System.Drawing.Size(885, 150)
+        Me.Hinweise.TabIndex = 10
+        Me.Hinweise.TabStop = False
         '
         'Abbrechen
         '
@@ -229,7 +229,7 @@ Partial Class Setup
         Me.Controls.Add(Me.Label6)
         Me.Controls.Add(Me.Label5)
         Me.Controls.Add(Me.KPPDB)
-        Me.Controls.Add(Me.OfficePfad)
+        Me.Controls.Add(Me.Hinweise)
         Me.Controls.Add(Me.VALNORIX_Installation)
         Me.Controls.Add(Me.Abbrechen)
         Me.Controls.Add(Me.Starttext)
@@ -250,7 +250,7 @@ Partial Class Setup
     Friend WithEvents Willkommen As Label
     Friend WithEvents Starttext As Label
     Friend WithEvents VALNORIX_Installation As Button
-    Friend WithEvents OfficePfad As TextBox
+    Friend WithEvents Hinweise As TextBox
     Friend WithEvents Abbrechen As Button
     Friend WithEvents KPPDB As Button
     Friend WithEvents Label5 As Label

@@ -18,11 +18,11 @@ Public Class Setup
 
         ' Pfade ermitteln
         Call System_pruefen()
-        OfficePfad.Text = gServerText & vbCrLf & vbCrLf & gDBText & vbCrLf & vbCrLf & gClientText
+        Hinweise.Text = gServerText & vbCrLf & vbCrLf & gDBText & vbCrLf & vbCrLf & gClientText
 
         ' Cleanup is only offered while the index on tabKonto is missing.
         If KontoIndexVorhanden() = "Nein" Then
-            OfficePfad.Text += vbCrLf & vbCrLf & "Der Index IX_Konto auf der Tabelle tabKonto fehlt. Bitte führen Sie NACH dem Update eine Datenbereinigung durch."
+            Hinweise.Text += vbCrLf & vbCrLf & "Der Index IX_Konto auf der Tabelle tabKonto fehlt. Bitte führen Sie NACH dem Update eine Datenbereinigung durch."
             Datenbereinigung.Enabled = True
         Else
             Datenbereinigung.Enabled = False

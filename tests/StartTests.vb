@@ -6,8 +6,8 @@ Public Class StartTests
         Using dialoge As New Dialoge
             Dim fenster = Starten()
             Assert.Equal("Update VALNORIX 7.91 (Lokale Installation) - Updateversion 7.91 vom 12.12.2019", fenster.Text)
-            Assert.Contains("Die VALNORIX-Datenbank muss von Version 7.85 auf Version 7.91 aktualisiert werden.", fenster.OfficePfad.Text)
-            Assert.Contains("Das VALNORIX-Frontend muss von Version 7.85 auf Version 7.91 aktualisiert werden", fenster.OfficePfad.Text)
+            Assert.Contains("Die VALNORIX-Datenbank muss von Version 7.85 auf Version 7.91 aktualisiert werden.", fenster.Hinweise.Text)
+            Assert.Contains("Das VALNORIX-Frontend muss von Version 7.85 auf Version 7.91 aktualisiert werden", fenster.Hinweise.Text)
             Assert.True(fenster.VALNORIX_Installation.Enabled)
             Assert.True(fenster.KPPDB.Enabled)
             Assert.StartsWith(Environment.GetEnvironmentVariable("Tmp"), gLogdatei)
@@ -24,7 +24,7 @@ Public Class StartTests
             Dim lokal As Boolean = server <> "ANDERER-SERVER"
             Using dialoge As New Dialoge
                 Dim fenster = Starten()
-                Assert.Equal(Not lokal, fenster.OfficePfad.Text.Contains("Bitte verwenden Sie die Netzwerkversion des Updates."))
+                Assert.Equal(Not lokal, fenster.Hinweise.Text.Contains("Bitte verwenden Sie die Netzwerkversion des Updates."))
                 Assert.Equal(lokal, fenster.KPPDB.Enabled)
                 Assert.Equal(lokal, fenster.VALNORIX_Installation.Enabled)
             End Using
