@@ -22,8 +22,8 @@ Public Class Datensicherung
             Datenpfad.Text = Datenpfad.Text & "\"
         End If
 
-        ' Example: "D:\Sich\" plus "VALNORIX_55_0503<year>_140709" gives
-        ' "D:\Sich\VALNORIX_55_0503<year>_140709\".
+        ' Example: "D:\Sich\" plus "VALNORIX_Sicherung_05032019_140709" gives
+        ' "D:\Sich\VALNORIX_Sicherung_05032019_140709\".
         strDatenpfad = Datenpfad.Text & KPPVorVersion.Text & "\"
         '   Ordner anlegen, falls nicht vorhanden
         KPPFunktionen.PruefeOrdner(strDatenpfad, "Sicherungsordner")
