@@ -1,7 +1,6 @@
 Imports System
 Imports System.IO
 Imports System.Data
-Imports System.Data.DataTable
 Imports System.Text
 Imports Microsoft.VisualBasic
 Imports Microsoft.Win32
